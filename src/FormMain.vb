@@ -872,7 +872,6 @@ Public Class FormMain
     Private Sub ButtonSale_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSale.Click
         Try
             saveDates()
-            Dim employeeid As String = "PDA"
             Dim remark As String = ("Desde PDA" & TextBoxRemark.Text).Replace("'", "''")
             Dim CustomerID As Integer = 1
             Dim EmployeeID As Integer = 1
