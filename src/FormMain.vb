@@ -85,6 +85,9 @@ Public Class FormMain
                 cmd.ExecuteNonQuery()
                 cmd.CommandText = "insert into config  (name,value)  values ('remark','')"
                 cmd.ExecuteNonQuery()
+                cmd.CommandText = "create table if not exists [Products] (ProductID integer PRIMARY KEY AUTOINCREMENT NOT NULL,UserCode nvarchar(50),BarCode nvarchar(50),ProductName nvarchar(200),ProductName2 nvarchar(200),ProductName3 nvarchar(50)," _
+                & "PricePurchase decimal,UnitPrice decimal,UnitsInStock double,UnitsOnOrder double,QuantityPerUnit int,QuantityPerUnit2nd int,ReorderLevel double,CategoryID int,SupplierID integer);"
+                cmd.ExecuteNonQuery()
             End If
             CType(cmd, IDisposable).Dispose()
         Catch ex As Exception
@@ -444,6 +447,7 @@ Public Class FormMain
             TextBoxReorderLevel.Text = ""
             TextBoxCategoryID.Text = ""
             TextBoxSupplierID.Text = ""
+            LabelPID.Text = ""
             Dim find As String = TextBoxFind.Text
             If find = "上传资料" Then
                 ' Lists rows marked "Local-" one at a time. LIMIT offset,1 picks the row for the
