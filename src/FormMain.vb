@@ -695,7 +695,12 @@ Public Class FormMain
         Dim taxa As Double = 0.21 '设置税率
         Dim orderremark As String = ""
         Dim updatemorebase As String
+        Dim sb As New StringBuilder()
 
+        ' Each pass sends the record shown on the form and then calls serch to step to the next
+        ' one. The pass count equals the number of local rows only when offset starts at 0, as
+        ' ButtonUpload leaves it.
+        For i As Integer = 0 To result_count - 1
         ' Non-numeric quantity, category and supplier fields fall back to 1 rather than failing.
         Dim quantityperunit As Integer = IIf(IsNumeric(TextBoxQuantityPerUnit.Text), TextBoxQuantityPerUnit.Text, 1)
         Dim quantityperunit2nd As Integer = IIf(IsNumeric(TextBoxQuantityPerUnit2nd.Text), TextBoxQuantityPerUnit2nd.Text, 1)
@@ -713,14 +718,8 @@ Public Class FormMain
         "ReorderLevel='" & TextBoxReorderLevel.Text.Replace("'", "''") & "'," & _
         "CategoryID='" & categoryid & "'," & _
         "SupplierID='" & supplierid & "'"
-
-        Dim sb As New StringBuilder()
         Dim count As Integer = 0
 
-        ' Each pass sends the record shown on the form and then calls serch to step to the next
-        ' one. The pass count equals the number of local rows only when offset starts at 0, as
-        ' ButtonUpload leaves it.
-        For i As Integer = 0 To result_count - 1
             ' The stub INSERT runs for every record, whether or not the code already exists on the
             ' server. The UPDATE that follows overwrites every row with this UserCode.
             sb.Append("INSERT INTO Products ([UserCode], [BarCode], [ProductName], [PricePurchase], [UnitPrice]) VALUES ( N'" & TextBoxUserCode.Text.Replace("'", "''") & "',N'" & TextBoxBarCode.Text.Replace("'", "''") & "',N'xx',0,0);")
