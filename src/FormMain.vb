@@ -741,6 +741,12 @@ Public Class FormMain
             SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
         Catch ex As Exception
         End Try
+        ' An order goes on from the first pending product and asks its own question at its end.
+        If Not editstockb Then
+            offset = 0
+            serch()
+            Exit Sub
+        End If
         Dim sqlupdate As String
         ' Answering Yes re-dates the local rows without the "Local-" prefix, which removes them
         ' from the upload list.
@@ -749,7 +755,7 @@ Public Class FormMain
             SQLite_quiry(sqlupdate)
         End If
 
-        ' When this returns, offset is 0 and the search box is empty.
+        ' After a direct edit, offset is 0 and the search box is empty.
         ButtonUpload.Text = "待上传"
         PanelMenu.Visible = False
         offset = 0
@@ -763,8 +769,8 @@ Public Class FormMain
         Try
             Dim employeeid As String = "PDA"
             Dim remark As String = ("Desde PDA" & TextBoxRemark.Text).Replace("'", "''")
-            ' saveDates pushes the product edits first. It may already have re-dated the local
-            ' rows and cleared the search before the order is built.
+            ' saveDates pushes the product edits first, then goes back to the first pending
+            ' product for the order's lines.
             saveDates()
             Dim nomina As Integer = 1
             Dim almacen As Integer = 1
