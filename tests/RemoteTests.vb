@@ -1,0 +1,196 @@
+Public Class RemoteTests
+    Private Shared Function Direct(ByVal form As iCart15.FormMain, ByVal password As String) As String
+        Return Spec & form.IsEncryptString(password, 10, True)
+    End Function
+
+    Private Shared Function ThroughDdns(ByVal form As iCart15.FormMain, ByVal ddnsPassword As String) As String
+        Return "shop&pw=" & form.IsEncryptString(ddnsPassword, 5, True) & Direct(form, "Secret1").Substring("127.0.0.1".Length)
+    End Function
+
+    Private Shared Function OrdersOn(ByVal form As iCart15.FormMain) As Boolean
+        Return form.ButtonPucharse.Enabled AndAlso form.ButtonSale.Enabled AndAlso form.ButtonEditDiret.Enabled
+    End Function
+
+    ''' <summary>菜单 then 测试连接, its message boxes answered with OK.</summary>
+    Private Shared Sub TestConnection(ByVal form As iCart15.FormMain)
+        form.MenuItem1.PerformClick()
+        Run(AddressOf form.ButtonTest.PerformClick)
+    End Sub
+
+    ''' <summary>Two pending products: quantities 2 and 1, purchase prices 3.5 and 4, sale prices 5 and 6.</summary>
+    Private Shared Sub TwoPendingProducts(ByVal form As iCart15.FormMain)
+        SaveProduct(form, "P1", "101", "Pear", "3.5", "5", "2", "10")
+        SaveProduct(form, "P2", "102", "Plum", "4", "6", "1", "20")
+    End Sub
+
+    ''' <summary>菜单, 待上传, then the order or edit button, its questions answered in turn.</summary>
+    Private Shared Sub Send(ByVal form As iCart15.FormMain, ByVal button As Button, ParamArray answers As DialogResult())
+        form.MenuItem1.PerformClick()
+        form.ButtonUpload.PerformClick()
+        Run(AddressOf button.PerformClick, answers.Select(AddressOf Press).ToArray())
+    End Sub
+
+    <Fact>
+    Sub TestConnectionDirectEnablesTheOrders()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                Configure(form, Direct(form, "Secret1"), False)
+                TestConnection(form)
+                Assert.Equal("成功连接", form.Text)
+                Assert.True(OrdersOn(form))
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub TestConnectionThroughDdnsEnablesTheOrders()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                Configure(form, ThroughDdns(form, "pw1"), True)
+                TestConnection(form)
+                Assert.Empty(Shown)
+                Assert.Equal("成功连接", form.Text)
+                Assert.True(OrdersOn(form))
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub DdnsDownIsReported()
+        Dim form As iCart15.FormMain = Start()
+        Try
+            Configure(form, ThroughDdns(form, "pw1"), True)
+            TestConnection(form)
+            Assert.Equal({"DDNS网络故障: DDNS服务器无法连接，请稍候再试。"}, Shown)
+            Assert.False(OrdersOn(form))
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Sub WrongDdnsPasswordIsReported()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                Configure(form, ThroughDdns(form, "wrong"), True)
+                TestConnection(form)
+                Assert.Equal({"DDNS授权失败: DDNS授权失败，请联系管理员"}, Shown)
+                Assert.False(OrdersOn(form))
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub SqlServerDownLeavesTheOrdersOff()
+        Dim form As iCart15.FormMain = Start()
+        Try
+            Configure(form, Direct(form, "Secret1"), False)
+            TestConnection(form)
+            Assert.False(OrdersOn(form))
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Sub WrongSqlPasswordLeavesTheOrdersOff()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                Configure(form, Direct(form, "wrong"), False)
+                TestConnection(form)
+                Assert.False(OrdersOn(form))
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub PendingListPagesThenTestsTheConnection()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                TwoPendingProducts(form)
+                Configure(form, Direct(form, "Secret1"), False)
+                form.MenuItem1.PerformClick()
+                Run(AddressOf form.ButtonUpload.PerformClick)
+                Assert.Equal("1/2", form.LabelPos.Text)
+                Assert.Equal("P1", form.TextBoxUserCode.Text)
+                Assert.True(OrdersOn(form))
+                form.ButtonNext.PerformClick()
+                Assert.Equal("P2", form.TextBoxUserCode.Text)
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub DirectEditSendsEachPendingProductOnce()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                TwoPendingProducts(form)
+                Configure(form, Direct(form, "Secret1"), False)
+                Send(form, form.ButtonEditDiret, DialogResult.No)
+                Send(form, form.ButtonEditDiret, DialogResult.Yes)
+                Assert.Equal({"操作完毕: 直接修改商品表完成，清空待上传数据吗？"}, Shown)
+                Assert.Equal(2L, standIns.Remote("select count(*) from Products"))
+                Assert.Equal("101|Pear|3.5|5.0|10.0", standIns.Remote("select BarCode||'|'||ProductName||'|'||PricePurchase||'|'||UnitPrice||'|'||UnitsInStock from Products where UserCode='P1'"))
+                Assert.Equal("102|Plum|4.0|6.0|20.0", standIns.Remote("select BarCode||'|'||ProductName||'|'||PricePurchase||'|'||UnitPrice||'|'||UnitsInStock from Products where UserCode='P2'"))
+                form.MenuItem1.PerformClick()
+                Run(AddressOf form.ButtonUpload.PerformClick)
+                Assert.Equal("0", Local(form, "select count(*) from Products where ProductName3 like 'Local-%'"))
+                Assert.Equal("", form.LabelPos.Text)
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub PurchaseOrderHasALineForEachPendingProduct()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                TwoPendingProducts(form)
+                Configure(form, Direct(form, "Secret1"), False)
+                Send(form, form.ButtonPucharse, DialogResult.Yes)
+                Assert.Equal({"操作完毕: 生成远端进货单完成" & vbCrLf & vbCrLf & "单据编号: 1" & vbCrLf & "清空待上传数据吗？"}, Shown)
+                Assert.Equal(11.0, standIns.Remote("select SubTotal from Purchase where OrderID=1"))
+                Assert.Equal("P1 2.0 3.5 5.0,P2 1.0 4.0 6.0", standIns.Remote("select group_concat(UserCode||' '||Quantity||' '||UnitPrice||' '||PriceSale) from [Purchase Details] where OrderID=1"))
+                Assert.Equal("0", Local(form, "select count(*) from Products where ProductName3 like 'Local-%'"))
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
+    <Fact>
+    Sub SaleOrderHasALineForEachPendingProduct()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                TwoPendingProducts(form)
+                Configure(form, Direct(form, "Secret1"), False)
+                Send(form, form.ButtonSale, DialogResult.Yes)
+                Assert.Equal({"操作完毕: 生成远端销售单完成" & vbCrLf & vbCrLf & "单据编号: 1" & vbCrLf & "清空待上传数据吗？"}, Shown)
+                Assert.Equal(16.0, standIns.Remote("select SubTotal from Orders where OrderID=1"))
+                Assert.Equal("P1 2.0 3.5 5.0,P2 1.0 4.0 6.0", standIns.Remote("select group_concat(UserCode||' '||Quantity||' '||UnitPricePuchase||' '||UnitPrice) from [Order Details] where OrderID=1"))
+                Assert.Equal("0", Local(form, "select count(*) from Products where ProductName3 like 'Local-%'"))
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+End Class

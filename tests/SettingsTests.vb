@@ -1,0 +1,29 @@
+Public Class SettingsTests
+    <Fact>
+    Sub OkKeepsTheSpecAndDdnsAndCancelChangesNothing()
+        Dim form As iCart15.FormMain = Start()
+        Try
+            Configure(form, "shop&pw=x,ds_shop,14330,,sqlexpress,y", True)
+            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", Local(form, "select value from config where name='ConnectionString'"))
+            Assert.Equal("True", Local(form, "select value from config where name='ddns'"))
+            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.MySettingsConnectionString)
+
+            form.ButtonMenu.PerformClick()
+            Dim reopened As String = ""
+            Run(AddressOf form.Buttoncfg.PerformClick,
+                Sub(dialog)
+                    Dim settings As iCart15.FormRemoteConStrAgente = CType(dialog, iCart15.FormRemoteConStrAgente)
+                    reopened = settings.TextBoxConStr.Text & "|" & settings.CheckBoxDDNS.Checked
+                    settings.TextBoxConStr.Text = "other"
+                    settings.CheckBoxDDNS.Checked = False
+                    settings.ButtonCancel.PerformClick()
+                End Sub)
+            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y|True", reopened)
+            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", Local(form, "select value from config where name='ConnectionString'"))
+            Assert.Equal("True", Local(form, "select value from config where name='ddns'"))
+            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.MySettingsConnectionString)
+        Finally
+            form.Close()
+        End Try
+    End Sub
+End Class
