@@ -32,7 +32,7 @@ Public Class DdnsServer
             Dim client As TcpClient = listener.AcceptTcpClient()
             Try
                 Serve(client)
-            Catch ex As IOException
+            Catch ex As Exception
             Finally
                 client.Close()
             End Try

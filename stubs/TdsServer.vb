@@ -76,8 +76,8 @@ Public Class TdsServer
                         Exit Do
                 End Select
             Loop
-        Catch ex As IOException
-        Catch ex As SocketException
+        Catch ex As Exception
+            ' A broken session ends; the server goes on.
         Finally
             If db IsNot Nothing Then db.Dispose()
             client.Close()
@@ -218,7 +218,7 @@ Public Class TdsServer
                         identity = CStr(command.ExecuteScalar())
                     End Using
                 End If
-            Catch ex As SQLiteException
+            Catch ex As Exception
                 WriteError(reply, 50000, 16, ex.Message)
                 WriteDone(reply, more Or DoneError, 0)
             End Try

@@ -158,35 +158,19 @@ Public Class RemoteTests
         End Using
     End Sub
 
-    <Fact>
-    Sub PurchaseOrderHasALineForEachPendingProduct()
+    <Theory>
+    <InlineData("进货单", "Purchase", "select group_concat(UserCode||' '||Quantity||' '||UnitPrice||' '||PriceSale) from [Purchase Details] where OrderID=1", 11.0)>
+    <InlineData("销售单", "Orders", "select group_concat(UserCode||' '||Quantity||' '||UnitPricePuchase||' '||UnitPrice) from [Order Details] where OrderID=1", 16.0)>
+    Sub OrderHasALineForEachPendingProduct(ByVal order As String, ByVal header As String, ByVal lines As String, ByVal subTotal As Double)
         Using standIns As New StandIns()
             Dim form As iCart15.FormMain = Start()
             Try
                 TwoPendingProducts(form)
                 Configure(form, Direct(form, "Secret1"), False)
-                Send(form, form.ButtonPucharse, DialogResult.Yes)
-                Assert.Equal({"操作完毕: 生成远端进货单完成" & vbCrLf & vbCrLf & "单据编号: 1" & vbCrLf & "清空待上传数据吗？"}, Shown)
-                Assert.Equal(11.0, standIns.Remote("select SubTotal from Purchase where OrderID=1"))
-                Assert.Equal("P1 2.0 3.5 5.0,P2 1.0 4.0 6.0", standIns.Remote("select group_concat(UserCode||' '||Quantity||' '||UnitPrice||' '||PriceSale) from [Purchase Details] where OrderID=1"))
-                Assert.Equal("0", Local(form, "select count(*) from Products where ProductName3 like 'Local-%'"))
-            Finally
-                form.Close()
-            End Try
-        End Using
-    End Sub
-
-    <Fact>
-    Sub SaleOrderHasALineForEachPendingProduct()
-        Using standIns As New StandIns()
-            Dim form As iCart15.FormMain = Start()
-            Try
-                TwoPendingProducts(form)
-                Configure(form, Direct(form, "Secret1"), False)
-                Send(form, form.ButtonSale, DialogResult.Yes)
-                Assert.Equal({"操作完毕: 生成远端销售单完成" & vbCrLf & vbCrLf & "单据编号: 1" & vbCrLf & "清空待上传数据吗？"}, Shown)
-                Assert.Equal(16.0, standIns.Remote("select SubTotal from Orders where OrderID=1"))
-                Assert.Equal("P1 2.0 3.5 5.0,P2 1.0 4.0 6.0", standIns.Remote("select group_concat(UserCode||' '||Quantity||' '||UnitPricePuchase||' '||UnitPrice) from [Order Details] where OrderID=1"))
+                Send(form, If(order = "进货单", form.ButtonPucharse, form.ButtonSale), DialogResult.Yes)
+                Assert.Equal({"操作完毕: 生成远端" & order & "完成" & vbCrLf & vbCrLf & "单据编号: 1" & vbCrLf & "清空待上传数据吗？"}, Shown)
+                Assert.Equal(subTotal, standIns.Remote("select SubTotal from " & header & " where OrderID=1"))
+                Assert.Equal("P1 2.0 3.5 5.0,P2 1.0 4.0 6.0", standIns.Remote(lines))
                 Assert.Equal("0", Local(form, "select count(*) from Products where ProductName3 like 'Local-%'"))
             Finally
                 form.Close()
