@@ -63,8 +63,8 @@ Public Class ProductTests
             form.TextBoxProductName.Text = "New"
             form.ButtonSave.PerformClick()
             Dim today As String = "Local-" & Date.Now.Day & "/" & Date.Now.Month & "/" & Date.Now.Year
-            Assert.Equal(today, Local(form, "select ProductName3 from Products where UserCode='N1'"))
-            Assert.Equal("1", Local(form, "select count(*) from Products where UserCode='N1'"))
+            Assert.Equal(today, form.SQLite_quiry("select ProductName3 from Products where UserCode='N1'"))
+            Assert.Equal("1", form.SQLite_quiry("select count(*) from Products where UserCode='N1'"))
         Finally
             form.Close()
         End Try
@@ -81,8 +81,8 @@ Public Class ProductTests
             form.ButtonFind.PerformClick()
             form.TextBoxProductName.Text = "NewThing"
             form.MenuItem2.PerformClick()
-            Assert.Equal("Apple", Local(form, "select ProductName from Products where UserCode='A1' and BarCode='111'"))
-            Assert.Equal("NewThing", Local(form, "select ProductName from Products where BarCode='999'"))
+            Assert.Equal("Apple", form.SQLite_quiry("select ProductName from Products where UserCode='A1' and BarCode='111'"))
+            Assert.Equal("NewThing", form.SQLite_quiry("select ProductName from Products where BarCode='999'"))
         Finally
             form.Close()
         End Try

@@ -1,10 +1,10 @@
 Public Class RemoteTests
     Private Shared Function Direct(ByVal form As iCart15.FormMain, ByVal password As String) As String
-        Return Spec & form.IsEncryptString(password, 10, True)
+        Return "127.0.0.1" & SpecTail & form.IsEncryptString(password, 10, True)
     End Function
 
     Private Shared Function ThroughDdns(ByVal form As iCart15.FormMain, ByVal ddnsPassword As String) As String
-        Return "shop&pw=" & form.IsEncryptString(ddnsPassword, 5, True) & Direct(form, "Secret1").Substring("127.0.0.1".Length)
+        Return "shop&pw=" & form.IsEncryptString(ddnsPassword, 5, True) & SpecTail & form.IsEncryptString("Secret1", 10, True)
     End Function
 
     Private Shared Function OrdersOn(ByVal form As iCart15.FormMain) As Boolean
@@ -150,7 +150,7 @@ Public Class RemoteTests
                 Assert.Equal("102|Plum|4.0|6.0|20.0", standIns.Remote("select BarCode||'|'||ProductName||'|'||PricePurchase||'|'||UnitPrice||'|'||UnitsInStock from Products where UserCode='P2'"))
                 form.MenuItem1.PerformClick()
                 Run(AddressOf form.ButtonUpload.PerformClick)
-                Assert.Equal("0", Local(form, "select count(*) from Products where ProductName3 like 'Local-%'"))
+                Assert.Equal("0", form.SQLite_quiry("select count(*) from Products where ProductName3 like 'Local-%'"))
                 Assert.Equal("", form.LabelPos.Text)
             Finally
                 form.Close()
@@ -171,7 +171,7 @@ Public Class RemoteTests
                 Assert.Equal({"操作完毕: 生成远端" & order & "完成" & vbCrLf & vbCrLf & "单据编号: 1" & vbCrLf & "清空待上传数据吗？"}, Shown)
                 Assert.Equal(subTotal, standIns.Remote("select SubTotal from " & header & " where OrderID=1"))
                 Assert.Equal("P1 2.0 3.5 5.0,P2 1.0 4.0 6.0", standIns.Remote(lines))
-                Assert.Equal("0", Local(form, "select count(*) from Products where ProductName3 like 'Local-%'"))
+                Assert.Equal("0", form.SQLite_quiry("select count(*) from Products where ProductName3 like 'Local-%'"))
             Finally
                 form.Close()
             End Try

@@ -4,8 +4,8 @@ Public Class SettingsTests
         Dim form As iCart15.FormMain = Start()
         Try
             Configure(form, "shop&pw=x,ds_shop,14330,,sqlexpress,y", True)
-            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", Local(form, "select value from config where name='ConnectionString'"))
-            Assert.Equal("True", Local(form, "select value from config where name='ddns'"))
+            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.SQLite_quiry("select value from config where name='ConnectionString'"))
+            Assert.Equal("True", form.SQLite_quiry("select value from config where name='ddns'"))
             Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.MySettingsConnectionString)
 
             form.ButtonMenu.PerformClick()
@@ -19,8 +19,8 @@ Public Class SettingsTests
                     settings.ButtonCancel.PerformClick()
                 End Sub)
             Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y|True", reopened)
-            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", Local(form, "select value from config where name='ConnectionString'"))
-            Assert.Equal("True", Local(form, "select value from config where name='ddns'"))
+            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.SQLite_quiry("select value from config where name='ConnectionString'"))
+            Assert.Equal("True", form.SQLite_quiry("select value from config where name='ddns'"))
             Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.MySettingsConnectionString)
         Finally
             form.Close()

@@ -10,7 +10,8 @@ Module Ui
     Public ReadOnly Folder As String = Path.GetDirectoryName(GetType(iCart15.FormMain).Assembly.Location)
     Public ReadOnly Database As String = Path.Combine(Folder, "iCart15.exe.db3")
     Public Const SqlPort As Integer = 14330
-    Public Const Spec As String = "127.0.0.1,ds_shop,14330,,sqlexpress,"
+    ''' <summary>The server spec after its host, up to the password.</summary>
+    Public ReadOnly SpecTail As String = ",ds_shop," & SqlPort & ",,sqlexpress,"
 
     ''' <summary>The caption and text of each message box answered, in order.</summary>
     Public Shown As New List(Of String)
@@ -90,10 +91,6 @@ Module Ui
         form.ButtonSave.PerformClick()
         form.MenuItem1.PerformClick()
     End Sub
-
-    Function Local(ByVal form As iCart15.FormMain, ByVal sql As String) As String
-        Return form.SQLite_quiry(sql)
-    End Function
 
     ''' <summary>
     ''' The stand-ins of stubs/, on a new data folder: the SQL one on SqlPort with sa's password
