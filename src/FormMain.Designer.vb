@@ -100,6 +100,7 @@ Partial Class FormMain
         '
         'ButtonUpload
         '
+        Me.ButtonUpload.BackColor = System.Drawing.SystemColors.Control
         Me.ButtonUpload.Location = New System.Drawing.Point(77, 6)
         Me.ButtonUpload.Name = "ButtonUpload"
         Me.ButtonUpload.Size = New System.Drawing.Size(68, 50)
@@ -108,6 +109,7 @@ Partial Class FormMain
         '
         'ButtonSave
         '
+        Me.ButtonSave.BackColor = System.Drawing.SystemColors.Control
         Me.ButtonSave.Location = New System.Drawing.Point(4, 61)
         Me.ButtonSave.Name = "ButtonSave"
         Me.ButtonSave.Size = New System.Drawing.Size(68, 50)
@@ -116,6 +118,7 @@ Partial Class FormMain
         '
         'Buttoncfg
         '
+        Me.Buttoncfg.BackColor = System.Drawing.SystemColors.Control
         Me.Buttoncfg.Location = New System.Drawing.Point(4, 119)
         Me.Buttoncfg.Name = "Buttoncfg"
         Me.Buttoncfg.Size = New System.Drawing.Size(68, 50)
@@ -167,6 +170,7 @@ Partial Class FormMain
         '
         'Button2
         '
+        Me.Button2.BackColor = System.Drawing.SystemColors.Control
         Me.Button2.Location = New System.Drawing.Point(77, 119)
         Me.Button2.Name = "Button2"
         Me.Button2.Size = New System.Drawing.Size(68, 50)
@@ -175,6 +179,7 @@ Partial Class FormMain
         '
         'ButtonTest
         '
+        Me.ButtonTest.BackColor = System.Drawing.SystemColors.Control
         Me.ButtonTest.Location = New System.Drawing.Point(77, 62)
         Me.ButtonTest.Name = "ButtonTest"
         Me.ButtonTest.Size = New System.Drawing.Size(68, 50)
@@ -183,6 +188,7 @@ Partial Class FormMain
         '
         'ButtonAdd
         '
+        Me.ButtonAdd.BackColor = System.Drawing.SystemColors.Control
         Me.ButtonAdd.Location = New System.Drawing.Point(3, 5)
         Me.ButtonAdd.Name = "ButtonAdd"
         Me.ButtonAdd.Size = New System.Drawing.Size(68, 50)
@@ -207,6 +213,7 @@ Partial Class FormMain
         '
         'ButtonEditDiret
         '
+        Me.ButtonEditDiret.BackColor = System.Drawing.SystemColors.Control
         Me.ButtonEditDiret.Location = New System.Drawing.Point(151, 119)
         Me.ButtonEditDiret.Name = "ButtonEditDiret"
         Me.ButtonEditDiret.Size = New System.Drawing.Size(68, 50)
@@ -215,6 +222,7 @@ Partial Class FormMain
         '
         'ButtonSale
         '
+        Me.ButtonSale.BackColor = System.Drawing.SystemColors.Control
         Me.ButtonSale.Location = New System.Drawing.Point(151, 6)
         Me.ButtonSale.Name = "ButtonSale"
         Me.ButtonSale.Size = New System.Drawing.Size(68, 50)
@@ -223,6 +231,7 @@ Partial Class FormMain
         '
         'ButtonPucharse
         '
+        Me.ButtonPucharse.BackColor = System.Drawing.SystemColors.Control
         Me.ButtonPucharse.Location = New System.Drawing.Point(151, 62)
         Me.ButtonPucharse.Name = "ButtonPucharse"
         Me.ButtonPucharse.Size = New System.Drawing.Size(68, 50)
