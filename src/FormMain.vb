@@ -698,8 +698,9 @@ Public Class FormMain
         Dim sb As New StringBuilder()
 
         ' Each pass sends the record shown on the form and then calls serch to step to the next
-        ' one. The pass count equals the number of local rows only when offset starts at 0, as
-        ' ButtonUpload leaves it.
+        ' one, starting from the first pending product whatever page is shown.
+        offset = 0
+        serch()
         For i As Integer = 0 To result_count - 1
         ' Non-numeric quantity, category and supplier fields fall back to 1 rather than failing.
         Dim quantityperunit As Integer = IIf(IsNumeric(TextBoxQuantityPerUnit.Text), TextBoxQuantityPerUnit.Text, 1)

@@ -158,6 +158,26 @@ Public Class RemoteTests
         End Using
     End Sub
 
+    <Fact>
+    Sub DirectEditFromTheLastPageSendsEveryPendingProduct()
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                TwoPendingProducts(form)
+                Configure(form, Direct(form, "Secret1"), False)
+                form.MenuItem1.PerformClick()
+                Run(AddressOf form.ButtonUpload.PerformClick)
+                form.ButtonNext.PerformClick()
+                Assert.Equal("2/2", form.LabelPos.Text)
+                Run(AddressOf form.ButtonEditDiret.PerformClick, Press(DialogResult.Yes))
+                Assert.Equal("P1 10.0,P2 20.0", standIns.Remote("select group_concat(UserCode||' '||UnitsInStock) from Products"))
+                Assert.Equal("0", form.SQLite_quiry("select count(*) from Products where ProductName3 like 'Local-%'"))
+            Finally
+                form.Close()
+            End Try
+        End Using
+    End Sub
+
     <Theory>
     <InlineData("进货单", "Purchase", "select group_concat(UserCode||' '||Quantity||' '||UnitPrice||' '||PriceSale) from [Purchase Details] where OrderID=1", 11.0)>
     <InlineData("销售单", "Orders", "select group_concat(UserCode||' '||Quantity||' '||UnitPricePuchase||' '||UnitPrice) from [Order Details] where OrderID=1", 16.0)>
