@@ -23,10 +23,15 @@ Public Class RemoteTests
         SaveProduct(form, "P2", "102", "Plum", "4", "6", "1", "20")
     End Sub
 
+    ''' <summary>菜单 then 待上传: the pending list, with the connection tested.</summary>
+    Private Shared Sub ShowPending(ByVal form As iCart15.FormMain)
+        form.MenuItem1.PerformClick()
+        Run(AddressOf form.ButtonUpload.PerformClick)
+    End Sub
+
     ''' <summary>菜单, 待上传, then the order or edit button, its questions answered in turn.</summary>
     Private Shared Sub Send(ByVal form As iCart15.FormMain, ByVal button As Button, ParamArray answers As DialogResult())
-        form.MenuItem1.PerformClick()
-        form.ButtonUpload.PerformClick()
+        ShowPending(form)
         Run(AddressOf button.PerformClick, answers.Select(AddressOf Press).ToArray())
     End Sub
 
@@ -122,8 +127,7 @@ Public Class RemoteTests
             Try
                 TwoPendingProducts(form)
                 Configure(form, Direct(form, "Secret1"), False)
-                form.MenuItem1.PerformClick()
-                Run(AddressOf form.ButtonUpload.PerformClick)
+                ShowPending(form)
                 Assert.Equal("1/2", form.LabelPos.Text)
                 Assert.Equal("P1", form.TextBoxUserCode.Text)
                 Assert.True(OrdersOn(form))
@@ -148,8 +152,7 @@ Public Class RemoteTests
                 Assert.Equal(2L, standIns.Remote("select count(*) from Products"))
                 Assert.Equal("101|Pear|3.5|5.0|10.0", standIns.Remote("select BarCode||'|'||ProductName||'|'||PricePurchase||'|'||UnitPrice||'|'||UnitsInStock from Products where UserCode='P1'"))
                 Assert.Equal("102|Plum|4.0|6.0|20.0", standIns.Remote("select BarCode||'|'||ProductName||'|'||PricePurchase||'|'||UnitPrice||'|'||UnitsInStock from Products where UserCode='P2'"))
-                form.MenuItem1.PerformClick()
-                Run(AddressOf form.ButtonUpload.PerformClick)
+                ShowPending(form)
                 Assert.Equal("0", form.SQLite_quiry("select count(*) from Products where ProductName3 like 'Local-%'"))
                 Assert.Equal("", form.LabelPos.Text)
             Finally
@@ -165,8 +168,7 @@ Public Class RemoteTests
             Try
                 TwoPendingProducts(form)
                 Configure(form, Direct(form, "Secret1"), False)
-                form.MenuItem1.PerformClick()
-                Run(AddressOf form.ButtonUpload.PerformClick)
+                ShowPending(form)
                 form.ButtonNext.PerformClick()
                 Assert.Equal("2/2", form.LabelPos.Text)
                 Run(AddressOf form.ButtonEditDiret.PerformClick, Press(DialogResult.Yes))
