@@ -17,10 +17,12 @@ Module Ui
     Public Shown As New List(Of String)
 
     ''' <summary>
-    ''' FormMain, My.Forms' default instance as My.Application makes it, shown on a new database.
+    ''' FormMain, My.Forms' default instance as My.Application makes it, shown on a new database
+    ''' and with new connection pools, free of an earlier test's failed connection.
     ''' </summary>
     Function Start() As iCart15.FormMain
         File.Delete(Database)
+        System.Data.SqlClient.SqlConnection.ClearAllPools()
         Dim form As iCart15.FormMain = iCart15.My.MyProject.Forms.FormMain
         form.Show()
         Return form
