@@ -329,9 +329,9 @@ Public Class FormMain
                 cconn1.Open()
                 cconn1.Close()
                 ConnectionString = cconn1.ConnectionString
-            Catch ex As SqlClient.SqlException
+            Catch ex As SqlClient.SqlException When ex.Number = 17
                 Dim number As Integer = ex.Number
-                ' Only error 17 yields text. Any other SqlException leaves ConnectionString as "".
+                ' Error 17 yields its own text. Any other SqlException goes on to the Catch below.
                 Select Case number
                     Case 17
                         Debug.WriteLine(Now & "  测试SQL错误")
@@ -339,9 +339,9 @@ Public Class FormMain
                         If name.Length > 0 Then ConnectionString = "ERROR"
                 End Select
             Catch a As Exception
-                ' For other failures, the connection is retried once with PW2014 unless field 3 is
-                ' "v14". With fewer than four fields, array_ip(3) throws and the inner Catch
-                ' builds the error text.
+                ' For other failures, a login failure among them, the connection is retried once
+                ' with PW2014 unless field 3 is "v14". With fewer than four fields, array_ip(3)
+                ' throws and the inner Catch builds the error text.
                 Try
                     If array_ip(3) <> "v14" Then
                         cconn1.ConnectionString = cconn1.ConnectionString.Replace(ipConnectPassword, PW2014)
@@ -383,8 +383,9 @@ Public Class FormMain
                 publicinfo = constr
             Case Else
                 Try
-                    ' An empty result also passes this check. It then leaves
-                    ' MySettingsConnectionStringReal empty, so the order buttons stay disabled.
+                    ' An empty result, from an unexpected error before connecting, also passes this
+                    ' check. It then leaves MySettingsConnectionStringReal empty, so the order
+                    ' buttons stay disabled.
                     If constr.IndexOf("连接错误") = -1 Then
                         MySettingsConnectionStringReal = constr
                         publicinfo = "成功连接"
@@ -574,6 +575,7 @@ Public Class FormMain
                 If Not reader.Item(14) Is System.DBNull.Value Then : TextBoxSupplierID.Text = reader.GetInt64(14) : End If
                 reval = True
             End While
+            reader.Close()
             publicinfo = CStr(offset + 1) & "/" & CStr(result_count)
             If Not reval Then
                 TextBoxBarCode.Text = TextBoxFind.Text
@@ -669,10 +671,11 @@ Public Class FormMain
         TextBoxProductName3.Text = "Local-" & Date.Now.Date.Day & "/" & Date.Now.Date.Month & "/" & Date.Now.Date.Year
         ' ProductName3 is set to "Local-" plus day/month/year without zero padding, which is the
         ' marker the "上传资料" search lists. The quantity field 数量 is stored in UnitsOnOrder, and
-        ' serch reads it back from there.
+        ' serch reads it back from there. The numbers go through sqlNumber, since the boxes show them
+        ' in the device's culture, and an empty box becomes NULL, which serch skips.
         changeStr = "update  Products set UserCode='" & TextBoxUserCode.Text.Replace("'", "''") & "', BarCode='" & TextBoxBarCode.Text.Replace("'", "''") & "'," _
-        & " ProductName='" & TextBoxProductName.Text.Replace("'", "''") & "', PricePurchase='" & TextBoxPricePurchase.Text.Replace("'", "''") & "', UnitPrice='" & TextBoxUnitPrice.Text.Replace("'", "''") & "', ProductName3='" & TextBoxProductName3.Text.Replace("'", "''") & "'" _
-        & ",UnitsInStock='" & TextBoxUnitsInStock.Text.Replace("'", "''") & "',UnitsOnOrder='" & TextBoxUnitsEdit.Text.Replace("'", "''") & "',ProductName2='" & TextBoxProductName2.Text.Replace("'", "''") & "',QuantityPerUnit='" & TextBoxQuantityPerUnit.Text.Replace("'", "''") & "',QuantityPerUnit2nd='" & TextBoxQuantityPerUnit2nd.Text.Replace("'", "''") & "',ReorderLevel='" & TextBoxReorderLevel.Text.Replace("'", "''") & "',CategoryID='" & TextBoxCategoryID.Text.Replace("'", "''") & "',SupplierID='" & TextBoxSupplierID.Text.Replace("'", "''") & "' where ProductID=" & LabelPID.Text
+        & " ProductName='" & TextBoxProductName.Text.Replace("'", "''") & "', PricePurchase=" & sqlNumber(TextBoxPricePurchase.Text) & ", UnitPrice=" & sqlNumber(TextBoxUnitPrice.Text) & ", ProductName3='" & TextBoxProductName3.Text.Replace("'", "''") & "'" _
+        & ",UnitsInStock=" & sqlNumber(TextBoxUnitsInStock.Text) & ",UnitsOnOrder=" & sqlNumber(TextBoxUnitsEdit.Text) & ",ProductName2='" & TextBoxProductName2.Text.Replace("'", "''") & "',QuantityPerUnit=" & sqlNumber(TextBoxQuantityPerUnit.Text) & ",QuantityPerUnit2nd=" & sqlNumber(TextBoxQuantityPerUnit2nd.Text) & ",ReorderLevel=" & sqlNumber(TextBoxReorderLevel.Text) & ",CategoryID=" & sqlNumber(TextBoxCategoryID.Text) & ",SupplierID=" & sqlNumber(TextBoxSupplierID.Text) & " where ProductID=" & LabelPID.Text
         SQLite_quiry(changeStr)
     End Sub
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonEditDiret.Click
@@ -690,15 +693,20 @@ Public Class FormMain
         End If
         Return "NULL"
     End Function
-    Private Sub saveDates(Optional ByVal editstockb As Boolean = False)
+    ''' <summary>
+    ''' Sends the pending products. False, after a message, when the server answers with an error.
+    ''' </summary>
+    Private Function saveDates(Optional ByVal editstockb As Boolean = False) As Boolean
 
         Dim taxa As Double = 0.21 '设置税率
         Dim orderremark As String = ""
         Dim updatemorebase As String
         Dim sb As New StringBuilder()
+        Dim reply As String = ""
 
         ' Each pass sends the record shown on the form and then calls serch to step to the next
-        ' one, starting from the first pending product whatever page is shown.
+        ' one, starting from the first pending product whatever the form shows.
+        TextBoxFind.Text = "上传资料"
         offset = 0
         serch()
         For i As Integer = 0 To result_count - 1
@@ -711,26 +719,26 @@ Public Class FormMain
 
         ' Only the direct-edit path sends UnitsInStock. Purchase and sale orders leave server
         ' stock as it is.
-        Dim editstock As String = IIf(editstockb, ",UnitsInStock = '" & TextBoxUnitsInStock.Text.Replace("'", "''") & "'", "")
+        Dim editstock As String = IIf(editstockb, ",UnitsInStock = " & sqlNumber(TextBoxUnitsInStock.Text), "")
 
         updatemorebase = " ,ProductName2='" & TextBoxProductName2.Text.Replace("'", "''") & "'," & _
         "QuantityPerUnit='" & quantityperunit & "'," & _
         "QuantityPerUnit2nd='" & quantityperunit2nd & "'," & _
-        "ReorderLevel='" & TextBoxReorderLevel.Text.Replace("'", "''") & "'," & _
+        "ReorderLevel=" & sqlNumber(TextBoxReorderLevel.Text) & "," & _
         "CategoryID='" & categoryid & "'," & _
         "SupplierID='" & supplierid & "'"
         Dim count As Integer = 0
 
-            ' The stub INSERT runs for every record, whether or not the code already exists on the
-            ' server. The UPDATE that follows overwrites every row with this UserCode.
-            sb.Append("INSERT INTO Products ([UserCode], [BarCode], [ProductName], [PricePurchase], [UnitPrice]) VALUES ( N'" & TextBoxUserCode.Text.Replace("'", "''") & "',N'" & TextBoxBarCode.Text.Replace("'", "''") & "',N'xx',0,0);")
-            sb.Append("UPDATE   Products   SET  UserCode = N'" & TextBoxUserCode.Text.Replace("'", "''") & "',BarCode = N'" & TextBoxBarCode.Text.Replace("'", "''") & "',ProductName = N'" & TextBoxProductName.Text.ToString().Replace("'", "''") & "', Tax='" & taxa & "', PricePurchase = " & sqlNumber(TextBoxPricePurchase.Text) & ",UnitPrice = " & sqlNumber(TextBoxUnitPrice.Text) & ",ProductName3 = '" & Date.Now.Date.Day & "/" & Date.Now.Date.Month & "/" & Date.Now.Date.Year & "',[MarketingNO]=" & marketingno & updatemorebase & editstock & "  WHERE UserCode = '" & TextBoxUserCode.Text.Replace("'", "''") & "' ;")
+            ' The stub INSERT runs only when the code is not yet on the server. The UPDATE that
+            ' follows overwrites the row with this UserCode.
+            sb.Append("INSERT INTO Products ([UserCode], [BarCode], [ProductName], [PricePurchase], [UnitPrice]) SELECT N'" & TextBoxUserCode.Text.Replace("'", "''") & "',N'" & TextBoxBarCode.Text.Replace("'", "''") & "',N'xx',0,0 WHERE NOT EXISTS (SELECT * FROM Products WHERE UserCode = N'" & TextBoxUserCode.Text.Replace("'", "''") & "');")
+            sb.Append("UPDATE   Products   SET  UserCode = N'" & TextBoxUserCode.Text.Replace("'", "''") & "',BarCode = N'" & TextBoxBarCode.Text.Replace("'", "''") & "',ProductName = N'" & TextBoxProductName.Text.ToString().Replace("'", "''") & "', Tax='" & taxa.ToString.Replace(",", ".") & "', PricePurchase = " & sqlNumber(TextBoxPricePurchase.Text) & ",UnitPrice = " & sqlNumber(TextBoxUnitPrice.Text) & ",ProductName3 = '" & Date.Now.Date.Day & "/" & Date.Now.Date.Month & "/" & Date.Now.Date.Year & "',[MarketingNO]=" & marketingno & updatemorebase & editstock & "  WHERE UserCode = '" & TextBoxUserCode.Text.Replace("'", "''") & "' ;")
 
             ' Statements are sent in batches once the text passes 50000 characters. The remainder
-            ' is sent after the loop.
+            ' is sent after the loop. Each reply is "" on success and is kept.
             If sb.ToString.Length > 50000 Then
                 Application.DoEvents()
-                SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
+                reply &= SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
                 sb = New StringBuilder()
             End If
             If offset < result_count - 1 Then
@@ -739,14 +747,19 @@ Public Class FormMain
             End If
         Next
         Try
-            SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
+            If sb.Length > 0 Then reply &= SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
         Catch ex As Exception
         End Try
+        ' An error leaves the pending products as they are, and no order follows.
+        If reply.Length > 0 Then
+            MsgBox("上传商品遇到错误,请检查远端主机是否连线." & reply)
+            Return False
+        End If
         ' An order goes on from the first pending product and asks its own question at its end.
         If Not editstockb Then
             offset = 0
             serch()
-            Exit Sub
+            Return True
         End If
         Dim sqlupdate As String
         ' Answering Yes re-dates the local rows without the "Local-" prefix, which removes them
@@ -762,7 +775,8 @@ Public Class FormMain
         offset = 0
         TextBoxFind.Text = ""
         serch()
-    End Sub
+        Return True
+    End Function
     ''' <summary>
     ''' 进货单
     ''' </summary>
@@ -772,7 +786,7 @@ Public Class FormMain
             Dim remark As String = ("Desde PDA" & TextBoxRemark.Text).Replace("'", "''")
             ' saveDates pushes the product edits first, then goes back to the first pending
             ' product for the order's lines.
-            saveDates()
+            If Not saveDates() Then Exit Sub
             Dim nomina As Integer = 1
             Dim almacen As Integer = 1
             Dim quantity As Integer = 0
@@ -824,6 +838,7 @@ Public Class FormMain
                 Dim Reintegro As Double = 0
                 Dim LineUnidades As Double = 0
                 Dim sb As New StringBuilder()
+                Dim failed As String = ""
                 Dim count As Integer = 0
 
                 For i As Integer = 0 To result_count - 1
@@ -840,7 +855,7 @@ Public Class FormMain
                     sb.Append(sqlstring)
                     If sb.ToString.Length > 50000 Then
                         Application.DoEvents()
-                        SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
+                        failed &= SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
                         sb = New StringBuilder()
                     End If
 
@@ -850,12 +865,12 @@ Public Class FormMain
                     End If
                 Next
                 ' The trailing select gives a numeric reply only if the last batch ran. With
-                ' no_msg True, errors come back as "" and nothing further happens.
-                If IsNumeric(SQL_quiry(MySettingsConnectionStringReal, sb.ToString & "select scope_identity()", True)) Then
+                ' no_msg True, errors come back as "", and a failed batch is reported below.
+                If IsNumeric(SQL_quiry(MySettingsConnectionStringReal, sb.ToString & "select scope_identity()", True)) AndAlso failed = "" Then
                     ' SubTotal is recomputed from the lines. For example, 2 × 3.5 plus 1 × 4 gives
                     ' 11. With no lines, SUM is NULL, the reply is "", and CDbl throws.
                     Dim total_s As Double = CDbl(SQL_quiry(MySettingsConnectionStringReal, "SELECT sum([UnitPrice]*[Quantity]) as stotal   FROM  [Purchase Details] where OrderID=" & rows, True))
-                    SQL_quiry(MySettingsConnectionStringReal, "update Purchase  set SubTotal=" & total_s & "  where OrderID=" & rows, False)
+                    SQL_quiry(MySettingsConnectionStringReal, "update Purchase  set SubTotal=" & total_s.ToString.Replace(",", ".") & "  where OrderID=" & rows, False)
                     Dim sqlupdate As String
                     If MsgBox("生成远端进货单完成" & vbCrLf & vbCrLf & "单据编号: " & rows & vbCrLf & "清空待上传数据吗？", vbYesNo, "操作完毕") = MsgBoxResult.Yes Then
                         sqlupdate = "update  Products set ProductName3='" & Date.Now.Date.Day & "/" & Date.Now.Date.Month & "/" & Date.Now.Date.Year & "' where ProductName3 like 'Local-%' "
@@ -868,6 +883,8 @@ Public Class FormMain
                     TextBoxFind.Text = ""
                     serch()
 
+                Else
+                    MsgBox("添加订单遇到错误,请检查远端主机是否连线." & failed)
                 End If
             Else
                 MsgBox("添加订单遇到错误,请检查远端主机是否连线.")
@@ -881,7 +898,7 @@ Public Class FormMain
     ''' </summary>
     Private Sub ButtonSale_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonSale.Click
         Try
-            saveDates()
+            If Not saveDates() Then Exit Sub
             Dim remark As String = ("Desde PDA" & TextBoxRemark.Text).Replace("'", "''")
             Dim CustomerID As Integer = 1
             Dim EmployeeID As Integer = 1
@@ -947,6 +964,7 @@ Public Class FormMain
                 Dim Reintegro As Double = 0
                 Dim LineUnidades As Double = 0
                 Dim sb As New StringBuilder()
+                Dim failed As String = ""
                 Dim count As Integer = 0
 
                 For i As Integer = 0 To result_count - 1
@@ -957,13 +975,12 @@ Public Class FormMain
                     unidades = CDbl(TextBoxUnitsEdit.Text)
                     preciocompra = CDbl(TextBoxPricePurchase.Text)
                     precioventa = CDbl(TextBoxUnitPrice.Text)
-                    ' The numbers here are concatenated in the current culture, without comma
-                    ' replacement.
-                    sqlstring = "INSERT INTO [Order Details] ([OrderID], [ProductID], [BarCode], [UserCode], [ProductName], [UnitPricePuchase], [UnitPrice], [Discount],[Quantity],[QuantityPerUnit2nd],[QuantityPerUnit],[Bultos2nd],[Bultos] ,[Tax], [TaxC] ) VALUES (" & OrderID & "," & codart & ",'" & codigo_b & "','" & codigo_user & "',N'" & concepto.Replace("'", "") & "'," & preciocompra & "," & precioventa & "," & dto & "," & unidades & "," & iva & "," & IVA21 & "," & subtitle1 & "," & subtitle2 & "," & Reintegro & "," & LineUnidades & ");"
+                    ' Prices and quantity have commas turned into dots, as in the purchase lines.
+                    sqlstring = "INSERT INTO [Order Details] ([OrderID], [ProductID], [BarCode], [UserCode], [ProductName], [UnitPricePuchase], [UnitPrice], [Discount],[Quantity],[QuantityPerUnit2nd],[QuantityPerUnit],[Bultos2nd],[Bultos] ,[Tax], [TaxC] ) VALUES (" & OrderID & "," & codart & ",'" & codigo_b & "','" & codigo_user & "',N'" & concepto.Replace("'", "") & "'," & preciocompra.ToString.Replace(",", ".") & "," & precioventa.ToString.Replace(",", ".") & "," & dto & "," & unidades.ToString.Replace(",", ".") & "," & iva & "," & IVA21 & "," & subtitle1 & "," & subtitle2 & "," & Reintegro & "," & LineUnidades & ");"
                     sb.Append(sqlstring)
                     If sb.ToString.Length > 50000 Then
                         Application.DoEvents()
-                        SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
+                        failed &= SQL_quiry(MySettingsConnectionStringReal, sb.ToString, False)
                         sb = New StringBuilder()
                     End If
                     If offset < result_count - 1 Then
@@ -971,10 +988,10 @@ Public Class FormMain
                         serch()
                     End If
                 Next
-                If IsNumeric(SQL_quiry(MySettingsConnectionStringReal, sb.ToString & "select scope_identity()", True)) Then
+                If IsNumeric(SQL_quiry(MySettingsConnectionStringReal, sb.ToString & "select scope_identity()", True)) AndAlso failed = "" Then
                     ' SubTotal is rebuilt as the sum of UnitPrice × Quantity for this OrderID.
                     Dim total_s As Double = CDbl(SQL_quiry(MySettingsConnectionStringReal, "SELECT sum([UnitPrice]*[Quantity]) as stotal   FROM  [Order Details] where OrderID=" & OrderID, True))
-                    SQL_quiry(MySettingsConnectionStringReal, "update Orders  set SubTotal=" & total_s & "  where OrderID=" & OrderID, False)
+                    SQL_quiry(MySettingsConnectionStringReal, "update Orders  set SubTotal=" & total_s.ToString.Replace(",", ".") & "  where OrderID=" & OrderID, False)
                     Dim sqlupdate As String
                     If MsgBox("生成远端销售单完成" & vbCrLf & vbCrLf & "单据编号: " & OrderID & vbCrLf & "清空待上传数据吗？", vbYesNo, "操作完毕") = MsgBoxResult.Yes Then
                         sqlupdate = "update  Products set ProductName3='" & Date.Now.Date.Day & "/" & Date.Now.Date.Month & "/" & Date.Now.Date.Year & "' where ProductName3 like 'Local-%' "
@@ -987,6 +1004,8 @@ Public Class FormMain
                     TextBoxFind.Text = ""
                     serch()
 
+                Else
+                    MsgBox("添加订单遇到错误,请检查远端主机是否连线." & failed)
                 End If
             Else
                 MsgBox("添加订单遇到错误,请检查远端主机是否连线.")
@@ -1021,9 +1040,8 @@ Public Class FormMain
     End Sub
 
     Private Sub ButtonAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonAdd.Click
-        ' An INSERT returns no scalar, so SQLite_quiry gives "" here and LabelPID ends up blank.
-        ' save() then inserts its own placeholder row and takes that row's id.
-        LabelPID.Text = SQLite_quiry("insert into Products(UserCode, BarCode, ProductName, PricePurchase, UnitPrice) values('xx','x','xxx',1,1)")
+        ' The placeholder row's id comes back from last_insert_rowid, and save() fills that row.
+        LabelPID.Text = SQLite_quiry("insert into Products(UserCode, BarCode, ProductName, PricePurchase, UnitPrice) values('xx','x','xxx',1,1); select last_insert_rowid()")
         save()
     End Sub
 

@@ -14,10 +14,9 @@ Public Class TdsServer
     Private Const DoneError As Integer = &H2
     Private Const DoneCount As Integer = &H10
 
-    ' The tables that the program writes, each with an identity. UserCode is unique so that the
-    ' product upload's INSERT then UPDATE leaves one row per code.
+    ' The tables that the program writes, each with an identity.
     Private Const Schema As String =
-        "create table if not exists Products (ProductID integer primary key autoincrement, UserCode nvarchar(50) unique, BarCode nvarchar(50), ProductName nvarchar(200), ProductName2 nvarchar(200), ProductName3 nvarchar(50), PricePurchase float, UnitPrice float, Tax float, MarketingNO nvarchar(50), QuantityPerUnit int, QuantityPerUnit2nd int, ReorderLevel float, CategoryID int, SupplierID int, UnitsInStock float);" &
+        "create table if not exists Products (ProductID integer primary key autoincrement, UserCode nvarchar(50), BarCode nvarchar(50), ProductName nvarchar(200), ProductName2 nvarchar(200), ProductName3 nvarchar(50), PricePurchase float, UnitPrice float, Tax float, MarketingNO nvarchar(50), QuantityPerUnit int, QuantityPerUnit2nd int, ReorderLevel float, CategoryID int, SupplierID int, UnitsInStock float);" &
         "create table if not exists Purchase (OrderID integer primary key autoincrement, SupplierID int, EmployeeID int, OrderDate nvarchar(30), Final nvarchar(10), Status nvarchar(20), SubTotal float, Remark nvarchar(300));" &
         "create table if not exists [Purchase Details] (ID integer primary key autoincrement, OrderID int, ProductID int, UserCode nvarchar(50), ProductName nvarchar(200), UnitPrice float, Discount float, Quantity float, QuantityPerUnit2nd int, QuantityPerUnit int, Bultos2nd int, Bultos int, Tax float, PriceSale float);" &
         "create table if not exists Orders (OrderID integer primary key autoincrement, CustomerID int, EmployeeID int, OrderDate nvarchar(30), Final nvarchar(10), Status nvarchar(20), FacturaID int, AlbaranID int, RequiredDate nvarchar(30), ShipName nvarchar(50), ShipAddress nvarchar(100), Remark nvarchar(300), SubTotal float, ValueAddTax float, Receivd float, PayMode nvarchar(20), Cash float, VISA float, PayOthers float, TaxInclude nvarchar(10), Profits float, TaxC float, PriceBase float, PriceIncTax float, AttachTax float, ShipPostalCode nvarchar(20), Discount float);" &

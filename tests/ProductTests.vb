@@ -64,7 +64,11 @@ Public Class ProductTests
             form.ButtonSave.PerformClick()
             Dim today As String = "Local-" & Date.Now.Day & "/" & Date.Now.Month & "/" & Date.Now.Year
             Assert.Equal(today, form.SQLite_quiry("select ProductName3 from Products where UserCode='N1'"))
-            Assert.Equal("1", form.SQLite_quiry("select count(*) from Products where UserCode='N1'"))
+            Assert.Equal("1", form.SQLite_quiry("select count(*) from Products"))
+            form.TextBoxFind.Text = "N1"
+            Run(AddressOf form.ButtonFind.PerformClick)
+            Assert.Empty(Shown)
+            Assert.Equal("New", form.TextBoxProductName.Text)
         Finally
             form.Close()
         End Try

@@ -1,3 +1,6 @@
+Imports System.Globalization
+Imports System.Threading
+
 Public Class RemoteTests
     Private Shared Function Direct(ByVal form As iCart15.FormMain, ByVal password As String) As String
         Return "127.0.0.1" & SpecTail & form.IsEncryptString(password, 10, True)
@@ -113,6 +116,8 @@ Public Class RemoteTests
             Try
                 Configure(form, Direct(form, "wrong"), False)
                 TestConnection(form)
+                Assert.StartsWith("出错:  连接错误 ", Assert.Single(Shown))
+                Assert.NotEqual("成功连接", form.Text)
                 Assert.False(OrdersOn(form))
             Finally
                 form.Close()
@@ -180,22 +185,76 @@ Public Class RemoteTests
         End Using
     End Sub
 
+    <Fact>
+    Sub DirectEditWithTheServerGoneKeepsThePendingProducts()
+        Dim form As iCart15.FormMain = Start()
+        Try
+            TwoPendingProducts(form)
+            Using standIns As New StandIns()
+                Configure(form, Direct(form, "Secret1"), False)
+                ShowPending(form)
+            End Using
+            Run(AddressOf form.ButtonEditDiret.PerformClick, Press(DialogResult.Yes))
+            Assert.Contains("上传商品遇到错误", Assert.Single(Shown))
+            Assert.Equal("2", form.SQLite_quiry("select count(*) from Products where ProductName3 like 'Local-%'"))
+        Finally
+            form.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Through 待上传, or with only 测试连接 pressed, so that the pending list is not shown.
+    ''' </summary>
     <Theory>
-    <InlineData("进货单", "Purchase", "select group_concat(UserCode||' '||Quantity||' '||UnitPrice||' '||PriceSale) from [Purchase Details] where OrderID=1", 11.0)>
-    <InlineData("销售单", "Orders", "select group_concat(UserCode||' '||Quantity||' '||UnitPricePuchase||' '||UnitPrice) from [Order Details] where OrderID=1", 16.0)>
-    Sub OrderHasALineForEachPendingProduct(ByVal order As String, ByVal header As String, ByVal lines As String, ByVal subTotal As Double)
+    <InlineData("进货单", "Purchase", "select group_concat(UserCode||' '||Quantity||' '||UnitPrice||' '||PriceSale) from [Purchase Details] where OrderID=1", 11.0, False)>
+    <InlineData("销售单", "Orders", "select group_concat(UserCode||' '||Quantity||' '||UnitPricePuchase||' '||UnitPrice) from [Order Details] where OrderID=1", 16.0, False)>
+    <InlineData("进货单", "Purchase", "select group_concat(UserCode||' '||Quantity||' '||UnitPrice||' '||PriceSale) from [Purchase Details] where OrderID=1", 11.0, True)>
+    <InlineData("销售单", "Orders", "select group_concat(UserCode||' '||Quantity||' '||UnitPricePuchase||' '||UnitPrice) from [Order Details] where OrderID=1", 16.0, True)>
+    Sub OrderHasALineForEachPendingProduct(ByVal order As String, ByVal header As String, ByVal lines As String, ByVal subTotal As Double, ByVal afterTheTestAlone As Boolean)
         Using standIns As New StandIns()
             Dim form As iCart15.FormMain = Start()
             Try
                 TwoPendingProducts(form)
                 Configure(form, Direct(form, "Secret1"), False)
-                Send(form, If(order = "进货单", form.ButtonPucharse, form.ButtonSale), DialogResult.Yes)
+                Dim button As Button = If(order = "进货单", form.ButtonPucharse, form.ButtonSale)
+                If afterTheTestAlone Then
+                    TestConnection(form)
+                    Run(AddressOf button.PerformClick, Press(DialogResult.Yes))
+                Else
+                    Send(form, button, DialogResult.Yes)
+                End If
                 Assert.Equal({"操作完毕: 生成远端" & order & "完成" & vbCrLf & vbCrLf & "单据编号: 1" & vbCrLf & "清空待上传数据吗？"}, Shown)
                 Assert.Equal(subTotal, standIns.Remote("select SubTotal from " & header & " where OrderID=1"))
                 Assert.Equal("P1 2.0 3.5 5.0,P2 1.0 4.0 6.0", standIns.Remote(lines))
                 Assert.Equal("0", form.SQLite_quiry("select count(*) from Products where ProductName3 like 'Local-%'"))
             Finally
                 form.Close()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A device whose culture writes a decimal comma: the product is typed and shown with commas,
+    ''' and the server gets the same fractions.
+    ''' </summary>
+    <Theory>
+    <InlineData("进货单", "Purchase", "select Quantity||' '||UnitPrice from [Purchase Details]", "1.5 3.5", 5.25)>
+    <InlineData("销售单", "Orders", "select Quantity||' '||UnitPrice from [Order Details]", "1.5 5.5", 8.25)>
+    Sub OrderUnderADecimalCommaKeepsItsFractions(ByVal order As String, ByVal header As String, ByVal lines As String, ByVal line As String, ByVal subTotal As Double)
+        Dim culture As CultureInfo = Thread.CurrentThread.CurrentCulture
+        Thread.CurrentThread.CurrentCulture = New CultureInfo("es-ES")
+        Using standIns As New StandIns()
+            Dim form As iCart15.FormMain = Start()
+            Try
+                SaveProduct(form, "P1", "101", "Pear", "3,5", "5,5", "1,5", "10,5")
+                Configure(form, Direct(form, "Secret1"), False)
+                Send(form, If(order = "进货单", form.ButtonPucharse, form.ButtonSale), DialogResult.Yes)
+                Assert.Equal(0.21, standIns.Remote("select Tax from Products"))
+                Assert.Equal(line, standIns.Remote(lines))
+                Assert.Equal(subTotal, standIns.Remote("select SubTotal from " & header))
+            Finally
+                form.Close()
+                Thread.CurrentThread.CurrentCulture = culture
             End Try
         End Using
     End Sub
