@@ -244,7 +244,7 @@ Public Class FormMain
     End Sub
 
     '窗体加载
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub FormMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The order buttons stay disabled until a connection test sets
         ' MySettingsConnectionStringReal.
         ButtonPucharse.Enabled = False
@@ -678,7 +678,7 @@ Public Class FormMain
         & ",UnitsInStock=" & sqlNumber(TextBoxUnitsInStock.Text) & ",UnitsOnOrder=" & sqlNumber(TextBoxUnitsEdit.Text) & ",ProductName2='" & TextBoxProductName2.Text.Replace("'", "''") & "',QuantityPerUnit=" & sqlNumber(TextBoxQuantityPerUnit.Text) & ",QuantityPerUnit2nd=" & sqlNumber(TextBoxQuantityPerUnit2nd.Text) & ",ReorderLevel=" & sqlNumber(TextBoxReorderLevel.Text) & ",CategoryID=" & sqlNumber(TextBoxCategoryID.Text) & ",SupplierID=" & sqlNumber(TextBoxSupplierID.Text) & " where ProductID=" & LabelPID.Text
         SQLite_quiry(changeStr)
     End Sub
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonEditDiret.Click
+    Private Sub ButtonEditDiret_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonEditDiret.Click
         saveDates(True)
 
     End Sub
