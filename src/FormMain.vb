@@ -122,7 +122,7 @@ Public Class FormMain
         End Try
     End Function
     '查询sql
-    Public Function SQL_quiry(ByVal SqlConnection As String, ByVal Sql_str As String, Optional ByVal no_msg As Boolean = False) As String
+    Public Function SQL_quiry(ByVal connectionString As String, ByVal Sql_str As String, Optional ByVal no_msg As Boolean = False) As String
         ' Each call opens its own connection, which the Finally always closes. With no_msg False,
         ' the scalar is discarded and success returns "". With no_msg True, command errors are
         ' swallowed and "" is returned. Other errors return "错误" plus the message, and a failed
@@ -130,7 +130,7 @@ Public Class FormMain
         If Sql_str.Length = 0 Then Return "false"
         Try
             Application.DoEvents()
-            Dim connection As New SqlClient.SqlConnection(SqlConnection)
+            Dim connection As New SqlClient.SqlConnection(connectionString)
             connection.Open()
             Try
                 Dim selectCMD As New SqlCommand
@@ -169,22 +169,19 @@ Public Class FormMain
     ''' <summary>
     ''' 负责授权的DDNS
     ''' </summary>
-    ''' <param name="ip">比如 "av41"</param>
-    Public Function getRegDDNS(ByVal ip As String) As String
-        Dim webclient As HttpWebRequest
+    ''' <param name="url">比如 "http://ddns.example/sql/?user=av41"</param>
+    Public Function getRegDDNS(ByVal url As String) As String
+        Dim request As HttpWebRequest
         Dim response As HttpWebResponse
         Dim resStream As System.IO.Stream
         Dim streamRead As System.IO.StreamReader
 
         Try
-            Dim strUrl As String
             Dim strData As String
 
-            strUrl = ip
-
-            ' ip is the full URL. Any exception returns "WebF", and an empty body returns "F".
-            webclient = HttpWebRequest.Create(strUrl)
-            response = webclient.GetResponse()
+            ' Any exception returns "WebF", and an empty body returns "F".
+            request = HttpWebRequest.Create(url)
+            response = request.GetResponse()
 
             resStream = response.GetResponseStream()
 
@@ -266,7 +263,7 @@ Public Class FormMain
             Dim ipDatabase As String = "ds_shop"
             Dim ipPort As String = "1433"
             Dim ipConnectPassword As String = IsEncryptString("ENCODED_PASSWORD_1", 5, False)
-            Dim ipConnectuid As String = "sqlexpress"
+            Dim ipInstance As String = "sqlexpress"
             Dim ConnectionString As String = ""
             '取出数组进行各种判断
 
@@ -293,9 +290,9 @@ Public Class FormMain
                 Catch ex As Exception
                 End Try
             End If
-            If array_ip.Length > 4 Then '第4位是用户
+            If array_ip.Length > 4 Then '第4位是实例
                 If array_ip(4).Length > 0 Then
-                    ipConnectuid = array_ip(4)
+                    ipInstance = array_ip(4)
                 End If
             End If
             If array_ip.Length > 5 Then '第5位是密码
@@ -303,7 +300,7 @@ Public Class FormMain
                     ipConnectPassword = IsEncryptString(array_ip(5), 10, False)
                 End If
             End If
-            Dim ConnectionStringPublic As String = "\" & ipConnectuid & "," & ipPort & ";Initial Catalog=" & ipDatabase & ";Persist Security Info=True;User ID=sa;Password=" & ipConnectPassword & ";Connection Timeout=1"
+            Dim ConnectionStringPublic As String = "\" & ipInstance & "," & ipPort & ";Initial Catalog=" & ipDatabase & ";Persist Security Info=True;User ID=sa;Password=" & ipConnectPassword & ";Connection Timeout=1"
             ' 申明一个新的SqlConnection连接数据库,
             Dim cconn1 As New SqlClient.SqlConnection()
             If DDNS Then
