@@ -15,7 +15,7 @@ Public Class FormMain
     Public MySettingsConnectionString As String = ""
     Public MySettingsConnectionStringReal As String = ""
     Public PW2014 As String = "PW2014_PLACEHOLDER"
-    Private Delegate Sub TestDelegate(ByVal publicinfo As String)
+    Private Delegate Sub ShowInfoDelegate(ByVal publicinfo As String)
     Dim conn As SQLiteConnection
     Public publicinfo As String = ""
     Public txtfind As String = ""
@@ -399,7 +399,7 @@ Public Class FormMain
 
         ' Invoke is used when called off the UI thread, since show_info sets the form title.
         If Me.InvokeRequired Then
-            Me.Invoke(New TestDelegate(AddressOf show_info), New Object() {publicinfo})
+            Me.Invoke(New ShowInfoDelegate(AddressOf show_info), New Object() {publicinfo})
         Else
             Call show_info(publicinfo)
         End If
@@ -467,7 +467,7 @@ Public Class FormMain
                         TextBoxFind.Text = ""
                         publicinfo = "无数据"
                         If Me.InvokeRequired Then
-                            Me.Invoke(New TestDelegate(AddressOf show_info), New Object() {publicinfo})
+                            Me.Invoke(New ShowInfoDelegate(AddressOf show_info), New Object() {publicinfo})
                         Else
                             Call show_info(publicinfo)
                         End If
@@ -507,7 +507,7 @@ Public Class FormMain
                             publicinfo = "无数据"
                             TextBoxFind.Text = ""
                             If Me.InvokeRequired Then
-                                Me.Invoke(New TestDelegate(AddressOf show_info), New Object() {publicinfo})
+                                Me.Invoke(New ShowInfoDelegate(AddressOf show_info), New Object() {publicinfo})
                             Else
                                 Call show_info(publicinfo)
                             End If
@@ -537,7 +537,7 @@ Public Class FormMain
                     If Not (TextBoxFind.TextLength > 0) Then
                         publicinfo = "请输入条码或者编号"
                         If Me.InvokeRequired Then
-                            Me.Invoke(New TestDelegate(AddressOf show_info), New Object() {publicinfo})
+                            Me.Invoke(New ShowInfoDelegate(AddressOf show_info), New Object() {publicinfo})
                         Else
                             Call show_info(publicinfo)
                         End If
@@ -579,7 +579,7 @@ Public Class FormMain
                 publicinfo = " 无数据"
             End If
             If Me.InvokeRequired Then
-                Me.Invoke(New TestDelegate(AddressOf show_info), New Object() {publicinfo})
+                Me.Invoke(New ShowInfoDelegate(AddressOf show_info), New Object() {publicinfo})
             Else
                 Call show_info(publicinfo)
             End If
@@ -589,7 +589,7 @@ Public Class FormMain
             MsgBox(ex.Message)
             publicinfo = "出错:" & ex.Message
             If Me.InvokeRequired Then
-                Me.Invoke(New TestDelegate(AddressOf show_info), New Object() {publicinfo})
+                Me.Invoke(New ShowInfoDelegate(AddressOf show_info), New Object() {publicinfo})
             Else
                 Call show_info(publicinfo)
             End If
@@ -818,8 +818,8 @@ Public Class FormMain
             ' The header is inserted with a SubTotal of 9999 and the new id is read with
             ' scope_identity in the same batch. CInt throws on a reply such as "" or "错误…", so a
             ' failed insert reaches the outer Catch.
-            Dim rows As Integer = CInt(SQL_quiry(MySettingsConnectionStringReal, sqlstring, True)) ' OrderID = scope_identity()
-            If IsNumeric(rows) Then
+            Dim OrderID As Integer = CInt(SQL_quiry(MySettingsConnectionStringReal, sqlstring, True)) ' OrderID = scope_identity()
+            If IsNumeric(OrderID) Then
                 Dim IVA21 As Integer = 1
                 Dim subtitle1 As Integer = 1
                 Dim subtitle2 As Integer = 1
@@ -848,7 +848,7 @@ Public Class FormMain
                     precioventa = CDbl(TextBoxUnitPrice.Text)
                     ' Prices and quantity have commas turned into dots. The other numeric columns
                     ' get fixed values.
-                    sqlstring = "INSERT INTO [Purchase Details] ([OrderID], [ProductID], [UserCode], [ProductName], [UnitPrice], [Discount],[Quantity],[QuantityPerUnit2nd],[QuantityPerUnit],[Bultos2nd],[Bultos] ,[Tax],PriceSale ) VALUES (" & rows & ",'" & codart & "','" & codigo_user & "',N'" & concepto.Replace("'", "") & "'," & preciocompra.ToString.Replace(",", ".") & "," & dto & "," & unidades.ToString.Replace(",", ".") & "," & iva & "," & IVA21 & "," & subtitle1 & "," & subtitle2 & "," & Reintegro & "," & precioventa.ToString.Replace(",", ".") & ");"
+                    sqlstring = "INSERT INTO [Purchase Details] ([OrderID], [ProductID], [UserCode], [ProductName], [UnitPrice], [Discount],[Quantity],[QuantityPerUnit2nd],[QuantityPerUnit],[Bultos2nd],[Bultos] ,[Tax],PriceSale ) VALUES (" & OrderID & ",'" & codart & "','" & codigo_user & "',N'" & concepto.Replace("'", "") & "'," & preciocompra.ToString.Replace(",", ".") & "," & dto & "," & unidades.ToString.Replace(",", ".") & "," & iva & "," & IVA21 & "," & subtitle1 & "," & subtitle2 & "," & Reintegro & "," & precioventa.ToString.Replace(",", ".") & ");"
                     sb.Append(sqlstring)
                     If sb.ToString.Length > 50000 Then
                         Application.DoEvents()
@@ -866,10 +866,10 @@ Public Class FormMain
                 If IsNumeric(SQL_quiry(MySettingsConnectionStringReal, sb.ToString & "select scope_identity()", True)) AndAlso failed = "" Then
                     ' SubTotal is recomputed from the lines. For example, 2 × 3.5 plus 1 × 4 gives
                     ' 11. With no lines, SUM is NULL, the reply is "", and CDbl throws.
-                    Dim total_s As Double = CDbl(SQL_quiry(MySettingsConnectionStringReal, "SELECT sum([UnitPrice]*[Quantity]) as stotal   FROM  [Purchase Details] where OrderID=" & rows, True))
-                    SQL_quiry(MySettingsConnectionStringReal, "update Purchase  set SubTotal=" & total_s.ToString.Replace(",", ".") & "  where OrderID=" & rows, False)
+                    Dim total_s As Double = CDbl(SQL_quiry(MySettingsConnectionStringReal, "SELECT sum([UnitPrice]*[Quantity]) as stotal   FROM  [Purchase Details] where OrderID=" & OrderID, True))
+                    SQL_quiry(MySettingsConnectionStringReal, "update Purchase  set SubTotal=" & total_s.ToString.Replace(",", ".") & "  where OrderID=" & OrderID, False)
                     Dim sqlupdate As String
-                    If MsgBox("生成远端进货单完成" & vbCrLf & vbCrLf & "单据编号: " & rows & vbCrLf & "清空待上传数据吗？", vbYesNo, "操作完毕") = MsgBoxResult.Yes Then
+                    If MsgBox("生成远端进货单完成" & vbCrLf & vbCrLf & "单据编号: " & OrderID & vbCrLf & "清空待上传数据吗？", vbYesNo, "操作完毕") = MsgBoxResult.Yes Then
                         sqlupdate = "update  Products set ProductName3='" & Date.Now.Date.Day & "/" & Date.Now.Date.Month & "/" & Date.Now.Date.Year & "' where ProductName3 like 'Local-%' "
                         SQLite_quiry(sqlupdate)
                     End If
