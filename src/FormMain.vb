@@ -89,7 +89,7 @@ Public Class FormMain
                 & "PricePurchase decimal,UnitPrice decimal,UnitsInStock double,UnitsOnOrder double,QuantityPerUnit int,QuantityPerUnit2nd int,ReorderLevel double,CategoryID int,SupplierID integer);"
                 cmd.ExecuteNonQuery()
             End If
-            CType(cmd, IDisposable).Dispose()
+            cmd.Dispose()
         Catch ex As Exception
         End Try
     End Sub
@@ -115,7 +115,7 @@ Public Class FormMain
                 End If
             Catch ex As Exception
             End Try
-            CType(cmd, IDisposable).Dispose()
+            cmd.Dispose()
             Return rs.ToString()
         Catch ex As Exception
             Return "false"
@@ -327,9 +327,8 @@ Public Class FormMain
                 cconn1.Close()
                 ConnectionString = cconn1.ConnectionString
             Catch ex As SqlClient.SqlException When ex.Number = 17
-                Dim number As Integer = ex.Number
                 ' Error 17 yields its own text. Any other SqlException goes on to the Catch below.
-                Select Case number
+                Select Case ex.Number
                     Case 17
                         Debug.WriteLine(Now & "  测试SQL错误")
                         ConnectionString = " 连接错误 :远程主机不在线" & vbCrLf & sqlerr
@@ -368,7 +367,6 @@ Public Class FormMain
     End Sub
     Private Sub sql(ByVal DDNS As Boolean, ByVal ip As String, ByVal save As Boolean)
         Dim constr As String = exp_sql_ConnectionString(DDNS, ip)
-        Dim ex As Exception
         Select Case constr
             Case "WebF"
                 constr = "DDNS服务器无法连接，请稍候再试。"
@@ -391,7 +389,7 @@ Public Class FormMain
                         publicinfo = constr
                         MsgBox(constr, MsgBoxStyle.Information, "出错")
                     End If
-                Catch ex
+                Catch ex As Exception
                     publicinfo = constr
                     MsgBox(constr, MsgBoxStyle.Information, "出错")
                 End Try
@@ -583,7 +581,7 @@ Public Class FormMain
             Else
                 Call show_info(publicinfo)
             End If
-            CType(cmd, IDisposable).Dispose()
+            cmd.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -628,7 +626,7 @@ Public Class FormMain
     ''' 待上传按钮
     ''' </summary>
     Private Sub ButtonUpload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonUpload.Click
-        Dim newip, remark As String
+        Dim newip As String
         ' The designer text of ButtonUpload ends in CR LF, so the Trim is what lets this Case
         ' match.
         Select Case ButtonUpload.Text.Trim()
@@ -729,7 +727,7 @@ Public Class FormMain
             ' The stub INSERT runs only when the code is not yet on the server. The UPDATE that
             ' follows overwrites the row with this UserCode.
             sb.Append("INSERT INTO Products ([UserCode], [BarCode], [ProductName], [PricePurchase], [UnitPrice]) SELECT N'" & TextBoxUserCode.Text.Replace("'", "''") & "',N'" & TextBoxBarCode.Text.Replace("'", "''") & "',N'xx',0,0 WHERE NOT EXISTS (SELECT * FROM Products WHERE UserCode = N'" & TextBoxUserCode.Text.Replace("'", "''") & "');")
-            sb.Append("UPDATE   Products   SET  UserCode = N'" & TextBoxUserCode.Text.Replace("'", "''") & "',BarCode = N'" & TextBoxBarCode.Text.Replace("'", "''") & "',ProductName = N'" & TextBoxProductName.Text.ToString().Replace("'", "''") & "', Tax='" & taxa.ToString.Replace(",", ".") & "', PricePurchase = " & sqlNumber(TextBoxPricePurchase.Text) & ",UnitPrice = " & sqlNumber(TextBoxUnitPrice.Text) & ",ProductName3 = '" & Date.Now.Date.Day & "/" & Date.Now.Date.Month & "/" & Date.Now.Date.Year & "',[MarketingNO]=" & marketingno & updatemorebase & editstock & "  WHERE UserCode = '" & TextBoxUserCode.Text.Replace("'", "''") & "' ;")
+            sb.Append("UPDATE   Products   SET  UserCode = N'" & TextBoxUserCode.Text.Replace("'", "''") & "',BarCode = N'" & TextBoxBarCode.Text.Replace("'", "''") & "',ProductName = N'" & TextBoxProductName.Text.Replace("'", "''") & "', Tax='" & taxa.ToString.Replace(",", ".") & "', PricePurchase = " & sqlNumber(TextBoxPricePurchase.Text) & ",UnitPrice = " & sqlNumber(TextBoxUnitPrice.Text) & ",ProductName3 = '" & Date.Now.Date.Day & "/" & Date.Now.Date.Month & "/" & Date.Now.Date.Year & "',[MarketingNO]=" & marketingno & updatemorebase & editstock & "  WHERE UserCode = '" & TextBoxUserCode.Text.Replace("'", "''") & "' ;")
 
             ' Statements are sent in batches once the text passes 50000 characters. The remainder
             ' is sent after the loop. Each reply is "" on success and is kept.
@@ -842,7 +840,7 @@ Public Class FormMain
                     codart = CInt(LabelPID.Text)
                     codigo_b = TextBoxBarCode.Text
                     codigo_user = TextBoxUserCode.Text.Replace("'", "''")
-                    concepto = TextBoxProductName.Text.ToString().Replace("'", "''")
+                    concepto = TextBoxProductName.Text.Replace("'", "''")
                     unidades = CDbl(TextBoxUnitsEdit.Text)
                     preciocompra = CDbl(TextBoxPricePurchase.Text)
                     precioventa = CDbl(TextBoxUnitPrice.Text)
@@ -968,7 +966,7 @@ Public Class FormMain
                     codart = CInt(LabelPID.Text)
                     codigo_b = TextBoxBarCode.Text.Replace("'", "''")
                     codigo_user = TextBoxUserCode.Text.Replace("'", "''")
-                    concepto = TextBoxProductName.Text.ToString().Replace("'", "''")
+                    concepto = TextBoxProductName.Text.Replace("'", "''")
                     unidades = CDbl(TextBoxUnitsEdit.Text)
                     preciocompra = CDbl(TextBoxPricePurchase.Text)
                     precioventa = CDbl(TextBoxUnitPrice.Text)
