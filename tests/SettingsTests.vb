@@ -2,11 +2,12 @@ Public Class SettingsTests
     <Fact>
     Sub OkKeepsTheSpecAndDdnsAndCancelChangesNothing()
         Dim form As iCart15.FormMain = Start()
+        Dim spec As String = "shop&pw=x" & SpecTail & "y"
         Try
-            Configure(form, "shop&pw=x,ds_shop,14330,,sqlexpress,y", True)
-            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.SQLite_quiry("select value from config where name='ConnectionString'"))
+            Configure(form, spec, True)
+            Assert.Equal(spec, form.SQLite_quiry("select value from config where name='ConnectionString'"))
             Assert.Equal("True", form.SQLite_quiry("select value from config where name='ddns'"))
-            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.MySettingsConnectionString)
+            Assert.Equal(spec, form.MySettingsConnectionString)
 
             form.ButtonMenu.PerformClick()
             Dim reopened As String = ""
@@ -18,10 +19,10 @@ Public Class SettingsTests
                     settings.CheckBoxDDNS.Checked = False
                     settings.ButtonCancel.PerformClick()
                 End Sub)
-            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y|True", reopened)
-            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.SQLite_quiry("select value from config where name='ConnectionString'"))
+            Assert.Equal(spec & "|True", reopened)
+            Assert.Equal(spec, form.SQLite_quiry("select value from config where name='ConnectionString'"))
             Assert.Equal("True", form.SQLite_quiry("select value from config where name='ddns'"))
-            Assert.Equal("shop&pw=x,ds_shop,14330,,sqlexpress,y", form.MySettingsConnectionString)
+            Assert.Equal(spec, form.MySettingsConnectionString)
         Finally
             form.Close()
         End Try
